@@ -585,7 +585,7 @@ Public Class Form1
             voice = Ds.Tables(0).Rows(i).Item("Voice")
 
 
-            If KapiVarmi(gateno) = False Then
+            If KapiVarmi(gateno) = True Then
                 ProgressBar1.Value = ProgressBar1.Value + 1
                 KapiKaydet(gateno, gatename, duration, 1, voice, True)
 
