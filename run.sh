@@ -7,7 +7,7 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 export STUB_HOME="${STUB_HOME:-$PWD/.stubs}"
-export MONO_REGISTRY_PATH="$STUB_HOME/registry" NTLM_USER_FILE="$STUB_HOME/ntlm_user" SQLSTUB_DATA="$STUB_HOME/sql" MONO_IOMAP=all
+export MONO_REGISTRY_PATH="$STUB_HOME/registry" NTLM_USER_FILE="$STUB_HOME/ntlm_user" SQLSTUB_DATA="$STUB_HOME/sql"
 mkdir -p "$MONO_REGISTRY_PATH"
 dotnet build tests/Tests.vbproj -nologo -v q
 

@@ -6,7 +6,6 @@
 Namespace Global.System.Data.OleDb
 
     Public Class OleDbConnection
-        Implements IDisposable
 
         Public Property ConnectionString As String
 
@@ -26,9 +25,6 @@ Namespace Global.System.Data.OleDb
                 Return ""
             End Get
         End Property
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-        End Sub
     End Class
 
     Public Class OleDbDataAdapter
