@@ -130,7 +130,6 @@ Module TdsServer
             offset += size
             packetId = CByte((packetId + 1) And 255)
         Loop Until offset = data.Length
-        reply.BaseStream.SetLength(0)
     End Sub
 
     Private Sub WriteBVarchar(ByVal w As BinaryWriter, ByVal text As String)
