@@ -2,7 +2,8 @@
 # Builds the program, its tests and the SQL Server stand-in, starts the stand-in, then
 #   ./run.sh        starts the program
 #   ./run.sh test   runs all the tests
-# under Xvfb where there is no display. The stand-in's registry, sign-in file and databases
+# under Xvfb where there is no display (-noreset: a server that resets when its last client
+# leaves refuses now and then the next one). The stand-in's registry, sign-in file and databases
 # live in .stubs/ (STUB_HOME to move them).
 set -euo pipefail
 cd "$(dirname "$0")"
@@ -18,7 +19,7 @@ if ! listening; then
     for _ in $(seq 100); do listening && break; sleep 0.1; done
 fi
 
-display() { if [ -n "${DISPLAY:-}" ]; then "$@"; else xvfb-run -a -s "-screen 0 1024x768x24" "$@"; fi; }
+display() { if [ -n "${DISPLAY:-}" ]; then "$@"; else xvfb-run -a -s "-screen 0 1024x768x24 -noreset" "$@"; fi; }
 if [ "${1:-}" = test ]; then
     runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/nunit.consolerunner/3.15.2/tools/nunit3-console.exe"
     status=0

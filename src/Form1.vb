@@ -41,14 +41,14 @@ Public Class Form1
     Dim access As Integer
     Dim credit As Integer
     Dim time As Boolean
-    Dim time1 As Integer
-    Dim time2 As Integer
-    Dim time3 As Integer
-    Dim time4 As Integer
-    Dim time5 As Integer
-    Dim time6 As Integer
-    Dim time7 As Integer
-    Dim time8 As Integer
+    Dim time1 As String
+    Dim time2 As String
+    Dim time3 As String
+    Dim time4 As String
+    Dim time5 As String
+    Dim time6 As String
+    Dim time7 As String
+    Dim time8 As String
     Dim sifre1 As Integer
     Dim sifre2 As Integer
     Dim apb As Boolean
@@ -311,9 +311,9 @@ Public Class Form1
             Dim regKey2 As RegistryKey
 
             regKey1 = Registry.LocalMachine
-            ' CreateSubKey opens the key for writing and creates it if missing. In a 32-bit
+            ' OpenSubKey opens the key read-only, so no administrator rights are needed. In a 32-bit
             ' process on 64-bit Windows, HKLM\Software is read through the 32-bit registry view.
-            regKey2 = regKey1.CreateSubKey("Software\Microsoft")
+            regKey2 = regKey1.OpenSubKey("Software\Microsoft")
             Try
                 ' OpenSubKey returns Nothing for a missing key, so ToString throws. The Catch then
                 ' treats SQL Server as not installed, hides the form and ends the program.
@@ -324,12 +324,14 @@ Public Class Form1
                     MessageBox.Show("SQL SERVER KURULU DEĞİL! LÜTFEN PROGRAM SATICINIZLA GÖRÜŞÜNÜZ", "HATA", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ElseIf Language = 2 Then
                     MessageBox.Show("СГЛ сервер не установлен! Просим вас связаться с программным продавцом", "ошибка", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                ElseIf Language = 3 Then
+                    MessageBox.Show("SQL SERVER IS NOT INSTALLED! PLEASE CONTACT YOUR PROGRAM VENDOR", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
 
                 End
             End Try
 
-            regKey2 = regKey1.CreateSubKey("Software\Microsoft\Microsoft SQL Server")
+            regKey2 = regKey1.OpenSubKey("Software\Microsoft\Microsoft SQL Server")
 
             Try
                 a = regKey2.OpenSubKey("MSSQL.1").ToString
@@ -339,13 +341,15 @@ Public Class Form1
                     MessageBox.Show("SQL SERVER KURULUM HATASI! LÜTFEN PROGRAM SATICINIZLA GÖRÜŞÜNÜZ", "HATA", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 ElseIf Language = 2 Then
                     MessageBox.Show("Ошибка в установке CГЛ сервера! Просим встретиться с программным продавцом", "ошибка", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                ElseIf Language = 3 Then
+                    MessageBox.Show("SQL SERVER INSTALLATION ERROR! PLEASE CONTACT YOUR PROGRAM VENDOR", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
 
                 End
             End Try
 
 
-            regKey2 = regKey1.CreateSubKey("Software\Microsoft\Microsoft SQL Server")
+            regKey2 = regKey1.OpenSubKey("Software\Microsoft\Microsoft SQL Server")
             Try
                 ' A SQLEXPRESS key selects the named instance .\SQLEXPRESS; without it, the
                 ' default local instance "." is used.
@@ -597,7 +601,7 @@ Public Class Form1
     ''' <summary>
     ''' Updates the Gates row with this number. No row is added, so the gate must already exist in
     ''' EACS_73 for anything to change. The statement text always writes groupno as 1 and the sound
-    ''' file Ornek1.wav. Errors are dropped silently, and Exit Sub still runs the Finally block.
+    ''' file Ornek1.wav. An error shows "Kapi hata", and Exit Sub still runs the Finally block.
     ''' </summary>
     Private Sub KapiKaydet(ByVal gateno As Integer, ByVal gatename As String, ByVal duration As Integer, ByVal groupno As Integer, ByVal voice As Boolean, ByVal active As Boolean)
         Dim con As New SqlClient.SqlConnection("Server=" & AnaFormVeritabaniAdi & ";Database=EACS_73;Integrated Security=SSPI;user=sa")
@@ -613,6 +617,7 @@ Public Class Form1
             con.Open()
             cmd.ExecuteNonQuery()
         Catch ex As Exception
+            MessageBox.Show("Kapi hata")
             Exit Sub
         Finally
             con.Close()
@@ -642,9 +647,8 @@ Public Class Form1
             index = 0
             PersonelKayitSayisi = Ds.Tables(0).Rows.Count
             dsPers = Ds
-
-            Timer1.Enabled = True
         End If
+        Timer1.Enabled = True
 
 
     End Sub
@@ -652,9 +656,11 @@ Public Class Form1
     ''' Inserts one Personnels row. The source supplies the fields up to gate46/motion46, and
     ''' everything after that is fixed here. gate0 and the gates and motions 47 to 99 are 1. The
     ''' identity and contact extras are empty strings. Column1 and Column8 are 0, and the dates are
-    ''' 1 January 1900. Voice is off, and the sound file is Ornek1.wav.
+    ''' 1 January 1900. Voice is off, and the sound file is Ornek1.wav. Returns True once the row
+    ''' is in.
     ''' </summary>
-    Private Sub PersonelKaydet(ByVal persid As Double, ByVal persih As String, ByVal persid1 As Double, ByVal persid2 As Double, ByVal persid3 As Double, ByVal persid4 As Double, ByVal hexadecimal As Boolean, ByVal name As String, ByVal surname As String, ByVal department As String, ByVal address As String, ByVal phone As String, ByVal mobil As String, ByVal access As Integer, ByVal credit As Integer, ByVal time As Boolean, ByVal time1 As Integer, ByVal time2 As Integer, ByVal time3 As Integer, ByVal time4 As Integer, ByVal time5 As Integer, ByVal time6 As Integer, ByVal time7 As Integer, ByVal time8 As Integer, ByVal sifre1 As Integer, ByVal sifre2 As Integer, ByVal apb As Boolean, ByVal state As Integer, ByVal picture As String, ByVal gate1 As Boolean, ByVal motion1 As Boolean, ByVal gate2 As Boolean, ByVal motion2 As Boolean, ByVal gate3 As Boolean, ByVal motion3 As Boolean, ByVal gate4 As Boolean, ByVal motion4 As Boolean, ByVal gate5 As Boolean, ByVal motion5 As Boolean, ByVal gate6 As Boolean, ByVal motion6 As Boolean, ByVal gate7 As Boolean, ByVal motion7 As Boolean, ByVal gate8 As Boolean, ByVal motion8 As Boolean, ByVal gate9 As Boolean, ByVal motion9 As Boolean, ByVal gate10 As Boolean, ByVal motion10 As Boolean, ByVal gate11 As Boolean, ByVal motion11 As Boolean, ByVal gate12 As Boolean, ByVal motion12 As Boolean, ByVal gate13 As Boolean, ByVal motion13 As Boolean, ByVal gate14 As Boolean, ByVal motion14 As Boolean, ByVal gate15 As Boolean, ByVal motion15 As Boolean, ByVal gate16 As Boolean, ByVal motion16 As Boolean, ByVal gate17 As Boolean, ByVal motion17 As Boolean, ByVal gate18 As Boolean, ByVal motion18 As Boolean, ByVal gate19 As Boolean, ByVal motion19 As Boolean, ByVal gate20 As Boolean, ByVal motion20 As Boolean, ByVal gate21 As Boolean, ByVal motion21 As Boolean, ByVal gate22 As Boolean, ByVal motion22 As Boolean, ByVal gate23 As Boolean, ByVal motion23 As Boolean, ByVal gate24 As Boolean, ByVal motion24 As Boolean, ByVal gate25 As Boolean, ByVal motion25 As Boolean, ByVal gate26 As Boolean, ByVal motion26 As Boolean, ByVal gate27 As Boolean, ByVal motion27 As Boolean, ByVal gate28 As Boolean, ByVal motion28 As Boolean, ByVal gate29 As Boolean, ByVal motion29 As Boolean, ByVal gate30 As Boolean, ByVal motion30 As Boolean, ByVal gate31 As Boolean, ByVal motion31 As Boolean, ByVal gate32 As Boolean, ByVal motion32 As Boolean, ByVal gate33 As Boolean, ByVal motion33 As Boolean, ByVal gate34 As Boolean, ByVal motion34 As Boolean, ByVal gate35 As Boolean, ByVal motion35 As Boolean, ByVal gate36 As Boolean, ByVal motion36 As Boolean, ByVal gate37 As Boolean, ByVal motion37 As Boolean, ByVal gate38 As Boolean, ByVal motion38 As Boolean, ByVal gate39 As Boolean, ByVal motion39 As Boolean, ByVal gate40 As Boolean, ByVal motion40 As Boolean, ByVal gate41 As Boolean, ByVal motion41 As Boolean, ByVal gate42 As Boolean, ByVal motion42 As Boolean, ByVal gate43 As Boolean, ByVal motion43 As Boolean, ByVal gate44 As Boolean, ByVal motion44 As Boolean, ByVal gate45 As Boolean, ByVal motion45 As Boolean, ByVal gate46 As Boolean, ByVal motion46 As Boolean)
+    Private Function PersonelKaydet(ByVal persid As Double, ByVal persih As String, ByVal persid1 As Double, ByVal persid2 As Double, ByVal persid3 As Double, ByVal persid4 As Double, ByVal hexadecimal As Boolean, ByVal name As String, ByVal surname As String, ByVal department As String, ByVal address As String, ByVal phone As String, ByVal mobil As String, ByVal access As Integer, ByVal credit As Integer, ByVal time As Boolean, ByVal time1 As String, ByVal time2 As String, ByVal time3 As String, ByVal time4 As String, ByVal time5 As String, ByVal time6 As String, ByVal time7 As String, ByVal time8 As String, ByVal sifre1 As Integer, ByVal sifre2 As Integer, ByVal apb As Boolean, ByVal state As Integer, ByVal picture As String, ByVal gate1 As Boolean, ByVal motion1 As Boolean, ByVal gate2 As Boolean, ByVal motion2 As Boolean, ByVal gate3 As Boolean, ByVal motion3 As Boolean, ByVal gate4 As Boolean, ByVal motion4 As Boolean, ByVal gate5 As Boolean, ByVal motion5 As Boolean, ByVal gate6 As Boolean, ByVal motion6 As Boolean, ByVal gate7 As Boolean, ByVal motion7 As Boolean, ByVal gate8 As Boolean, ByVal motion8 As Boolean, ByVal gate9 As Boolean, ByVal motion9 As Boolean, ByVal gate10 As Boolean, ByVal motion10 As Boolean, ByVal gate11 As Boolean, ByVal motion11 As Boolean, ByVal gate12 As Boolean, ByVal motion12 As Boolean, ByVal gate13 As Boolean, ByVal motion13 As Boolean, ByVal gate14 As Boolean, ByVal motion14 As Boolean, ByVal gate15 As Boolean, ByVal motion15 As Boolean, ByVal gate16 As Boolean, ByVal motion16 As Boolean, ByVal gate17 As Boolean, ByVal motion17 As Boolean, ByVal gate18 As Boolean, ByVal motion18 As Boolean, ByVal gate19 As Boolean, ByVal motion19 As Boolean, ByVal gate20 As Boolean, ByVal motion20 As Boolean, ByVal gate21 As Boolean, ByVal motion21 As Boolean, ByVal gate22 As Boolean, ByVal motion22 As Boolean, ByVal gate23 As Boolean, ByVal motion23 As Boolean, ByVal gate24 As Boolean, ByVal motion24 As Boolean, ByVal gate25 As Boolean, ByVal motion25 As Boolean, ByVal gate26 As Boolean, ByVal motion26 As Boolean, ByVal gate27 As Boolean, ByVal motion27 As Boolean, ByVal gate28 As Boolean, ByVal motion28 As Boolean, ByVal gate29 As Boolean, ByVal motion29 As Boolean, ByVal gate30 As Boolean, ByVal motion30 As Boolean, ByVal gate31 As Boolean, ByVal motion31 As Boolean, ByVal gate32 As Boolean, ByVal motion32 As Boolean, ByVal gate33 As Boolean, ByVal motion33 As Boolean, ByVal gate34 As Boolean, ByVal motion34 As Boolean, ByVal gate35 As Boolean, ByVal motion35 As Boolean, ByVal gate36 As Boolean, ByVal motion36 As Boolean, ByVal gate37 As Boolean, ByVal motion37 As Boolean, ByVal gate38 As Boolean, ByVal motion38 As Boolean, ByVal gate39 As Boolean, ByVal motion39 As Boolean, ByVal gate40 As Boolean, ByVal motion40 As Boolean, ByVal gate41 As Boolean, ByVal motion41 As Boolean, ByVal gate42 As Boolean, ByVal motion42 As Boolean, ByVal gate43 As Boolean, ByVal motion43 As Boolean, ByVal gate44 As Boolean, ByVal motion44 As Boolean, ByVal gate45 As Boolean, ByVal motion45 As Boolean, ByVal gate46 As Boolean, ByVal motion46 As Boolean) As Boolean
+        PersonelKaydet = False
         Dim con As New SqlClient.SqlConnection("Server=" & AnaFormVeritabaniAdi & ";Database=EACS_73;Integrated Security=SSPI;user=sa")
 
         ' The column list and the VALUES list are matched by position, so they must stay in the
@@ -1017,9 +1023,10 @@ Public Class Form1
         Try
             con.Open()
             cmd.ExecuteNonQuery()
+            PersonelKaydet = True
         Catch ex As Exception
-            ' The error is shown and not rethrown, so Timer1_Tick goes on to the follow-up records
-            ' for this person.
+            ' The error is shown and not rethrown. False keeps Timer1_Tick from the follow-up
+            ' records for this person.
             MessageBox.Show(ex.Message)
         Finally
             con.Close()
@@ -1027,7 +1034,7 @@ Public Class Form1
             cmd.Dispose()
         End Try
 
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Returns True when database EACS_73 exists on the chosen server. If the first server cannot
@@ -1066,9 +1073,8 @@ Public Class Form1
             AnaFormVeritabaniAdi = "."
             con = New SqlClient.SqlConnection("Server=" & AnaFormVeritabaniAdi & ";Database=Master;Integrated Security=SSPI;user=sa")
             cmd = New SqlClient.SqlCommand("select * from sys.databases where name='EACS_73'", con)
-            con.Open()
             Try
-
+                con.Open()
 
                 reader = cmd.ExecuteReader
 
@@ -1127,12 +1133,12 @@ Public Class Form1
 
         cmd.Parameters.Add("@persid", SqlDbType.BigInt).Value = Persid
 
-        ' Errors are swallowed: a failed insert leaves no message row and nothing is reported.
+        ' A failed insert leaves no message row, and its error is shown.
         Try
             con.Open()
             cmd.ExecuteNonQuery()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         Finally
             con.Close()
             ' ClearAllPools empties every SqlClient pool in the process, so the next Open of any
@@ -1158,9 +1164,8 @@ Public Class Form1
         ' tick, after every insert for this row has run.
         ind = index
 
-        ' Reached on the tick after the last row, when index equals the row count. PersonnelAktar
-        ' starts the timer only when the source table has at least one row. With an empty
-        ' Personnels table this branch never runs, and the form stays open without a summary.
+        ' Reached on the tick after the last row, when index equals the row count. With an empty
+        ' Personnels table both are 0, so the first tick gives the summary.
         If index = PersonelKayitSayisi Then
             Timer1.Enabled = False
 
@@ -1474,16 +1479,19 @@ Public Class Form1
                     Label2.Text = "Aktarılan Personel Sayısı : " & kayitedilenindex
                 End If
 
-                PersonelKaydet(persid, persih, persid1, persid2, persid3, persid4, hexadecimal, personName, surname, department, address, phone, mobil, access, credit, time, time1, time2, time3, time4, time5, time6, time7, time8, sifre1, sifre2, apb, state, picture, gate1, motion1, gate2, motion2, gate3, motion3, gate4, motion4, gate5, motion5, gate6, motion6, gate7, motion7, gate8, motion8, gate9, motion9, gate10, motion10, gate11, motion11, gate12, motion12, gate13, motion13, gate14, motion14, gate15, motion15, gate16, motion16, gate17, motion17, gate18, motion18, gate19, motion19, gate20, motion20, gate21, motion21, gate22, motion22, gate23, motion23, gate24, motion24, gate25, motion25, gate26, motion26, gate27, motion27, gate28, motion28, gate29, motion29, gate30, motion30, gate31, motion31, gate32, motion32, gate33, motion33, gate34, motion34, gate35, motion35, gate36, motion36, gate37, motion37, gate38, motion38, gate39, motion39, gate40, motion40, gate41, motion41, gate42, motion42, gate43, motion43, gate44, motion44, gate45, motion45, gate46, motion46)
+                If PersonelKaydet(persid, persih, persid1, persid2, persid3, persid4, hexadecimal, personName, surname, department, address, phone, mobil, access, credit, time, time1, time2, time3, time4, time5, time6, time7, time8, sifre1, sifre2, apb, state, picture, gate1, motion1, gate2, motion2, gate3, motion3, gate4, motion4, gate5, motion5, gate6, motion6, gate7, motion7, gate8, motion8, gate9, motion9, gate10, motion10, gate11, motion11, gate12, motion12, gate13, motion13, gate14, motion14, gate15, motion15, gate16, motion16, gate17, motion17, gate18, motion18, gate19, motion19, gate20, motion20, gate21, motion21, gate22, motion22, gate23, motion23, gate24, motion24, gate25, motion25, gate26, motion26, gate27, motion27, gate28, motion28, gate29, motion29, gate30, motion30, gate31, motion31, gate32, motion32, gate33, motion33, gate34, motion34, gate35, motion35, gate36, motion36, gate37, motion37, gate38, motion38, gate39, motion39, gate40, motion40, gate41, motion41, gate42, motion42, gate43, motion43, gate44, motion44, gate45, motion45, gate46, motion46) Then
 
-                ' The follow-up writes use the same persid, each on its own connection and with no
-                ' shared transaction, in this order: message, elevators, time window, counter.
-                MesajSave(persid)
+                    ' The follow-up writes use the same persid, each on its own connection and with
+                    ' no shared transaction, in this order: message, elevators, time window, counter.
+                    MesajSave(persid)
 
-                elevatorKayıt(persid)
-                PersonelZamanKayit(persid)
+                    elevatorKayıt(persid)
+                    PersonelZamanKayit(persid)
 
-                Me.PersonelKontorKayit(persid)
+                    Me.PersonelKontorKayit(persid)
+                Else
+                    kayitedilenindex -= 1
+                End If
 
             End If
 
@@ -1496,7 +1504,7 @@ Public Class Form1
 
     ''' <summary>
     ''' Default counter row: Devrede is 1, CounterType is 0, and every load, price and total field
-    ''' is 0. Errors are swallowed.
+    ''' is 0. An error is shown.
     ''' </summary>
     Private Sub PersonelKontorKayit(ByVal Persid As Double)
 
@@ -1511,7 +1519,7 @@ Public Class Form1
             con.Open()
             com.ExecuteNonQuery()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         Finally
             con.Close()
             SqlClient.SqlConnection.ClearAllPools()
@@ -1522,7 +1530,7 @@ Public Class Form1
 
     ''' <summary>
     ''' Default time-window row: both windows run 00:00 to 00:00 and are inactive, and all seven
-    ''' days are set to 1. Errors are swallowed.
+    ''' days are set to 1. An error is shown.
     ''' </summary>
     Private Sub PersonelZamanKayit(ByVal Persid As Double)
         Dim con As New SqlClient.SqlConnection("Server=" & AnaFormVeritabaniAdi & ";Database=EACS_73;Integrated Security=SSPI;user=sa")
@@ -1533,7 +1541,7 @@ Public Class Form1
             con.Open()
             cmd.ExecuteNonQuery()
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message)
         Finally
             con.Close()
             SqlClient.SqlConnection.ClearAllPools()

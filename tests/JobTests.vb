@@ -16,16 +16,26 @@ Public Class JobTests
     ''' may report a form they fail to dispose.
     ''' </summary>
     Private Shared Function Run(ByVal registry As String, ByVal ParamArray args() As String) As String
+        Return Run(Child(registry, args))
+    End Function
+
+    Private Shared Function Child(ByVal registry As String, ByVal args() As String) As ProcessStartInfo
         Dim start As New ProcessStartInfo("mono", """" & GetType(JobTests).Assembly.Location & """ " & String.Join(" ", args.Select(Function(a) """" & a & """")))
         start.UseShellExecute = False
         start.RedirectStandardOutput = True
         start.RedirectStandardError = True
         If registry IsNot Nothing Then start.EnvironmentVariables("MONO_REGISTRY_PATH") = registry
+        Return start
+    End Function
+
+    Private Shared Function Run(ByVal start As ProcessStartInfo) As String
         Using child As Process = Process.Start(start)
             child.StandardError.ReadToEndAsync()
-            Dim output As String = child.StandardOutput.ReadToEnd()
-            Assert.That(child.WaitForExit(60000), "the program did not end")
-            Return output
+            Dim output = child.StandardOutput.ReadToEndAsync()
+            Dim ended As Boolean = child.WaitForExit(60000)
+            If Not ended Then child.Kill()
+            Assert.That(ended, "the program did not end")
+            Return output.Result
         End Using
     End Function
 
@@ -116,9 +126,22 @@ Public Class JobTests
     End Sub
 
     <Test>
-    Public Sub TransferEndsWithoutEacs73()
+    Public Sub TransferTakesPersonsWithoutTimes()
+        StringAssert.Contains("message: BİLGİ | 3 Personel Veri Tabanına Aktarıldı.", Run(Nothing, "transfer", Source, "without times"))
+    End Sub
+
+    <Test>
+    Public Sub TransferEndsWithoutEacs73OrAnyServer()
         File.Delete(Target)
         Dim output As String = Run(Nothing, "transfer", Source)
+        StringAssert.Contains("message: UYARI | Önce AC-073.Exe yi Çalıştırıp Veritabanı Oluşturun", output)
+        StringAssert.DoesNotContain("closed", output)
+
+        ' In a network namespace of its own, with only loopback up, no SQL Server answers.
+        Dim start As ProcessStartInfo = Child(Nothing, {"transfer", Source})
+        start.Arguments = "-n sh -c 'ip link set lo up && exec mono " & start.Arguments & "'"
+        start.FileName = "unshare"
+        output = Run(start)
         StringAssert.Contains("message: UYARI | Önce AC-073.Exe yi Çalıştırıp Veritabanı Oluşturun", output)
         StringAssert.DoesNotContain("closed", output)
     End Sub

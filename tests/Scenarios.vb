@@ -33,6 +33,18 @@ Module Scenarios
         Next
     End Sub
 
+    ''' <summary>
+    ''' Clears zaman1 to zaman8 of every source person, once Timer2 has loaded them and before
+    ''' Timer1 handles the first: the fixture has no person without times, and nothing here writes .mdb.
+    ''' </summary>
+    Private Sub ClearTimes()
+        For Each person As DataRow In CType(Field(form, "dsPers"), DataSet).Tables(0).Rows
+            For n As Integer = 1 To 8
+                person("zaman" & n) = DBNull.Value
+            Next
+        Next
+    End Sub
+
     Private Sub PrintTexts()
         Dim tips As ToolTip = CType(Field(form, "_ToolTip1"), ToolTip)
         Print("texts", String.Join(" | ", form.Text, Control("Label1").Text, tips.GetToolTip(Control("Button3")), tips.GetToolTip(Control("Button1")), tips.GetToolTip(Control("Button2"))))
@@ -56,6 +68,7 @@ Module Scenarios
                                            form.Close()
                                        Case "transfer"
                                            Control("TextBox1").Text = If(args.Length > 1, args(1), "")
+                                           If args.Length > 2 Then AddHandler CType(Field(form, "_Timer2"), Timer).Tick, Sub() ClearTimes()
                                            CType(Control("Button3"), Button).PerformClick()
                                            If args.Length = 1 Then
                                                Print("enabled", Control("Button1").Enabled & " " & Control("Button3").Enabled)
