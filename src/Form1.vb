@@ -20,7 +20,7 @@ Public Class Form1
     Dim persid As Double
 
 
-    Dim a As String = ""
+    Dim SQLInstanceVarmi As String = ""
 
     ''' <summary>
     ''' Together with the fields below, holds one source person between the reads in Timer1_Tick and
@@ -334,7 +334,7 @@ Public Class Form1
             regKey2 = regKey1.OpenSubKey("Software\Microsoft\Microsoft SQL Server")
 
             Try
-                a = regKey2.OpenSubKey("MSSQL.1").ToString
+                SQLInstanceVarmi = regKey2.OpenSubKey("MSSQL.1").ToString
             Catch ex As Exception
                 Me.Hide()
                 If Language = 1 Then
@@ -353,7 +353,7 @@ Public Class Form1
             Try
                 ' A SQLEXPRESS key selects the named instance .\SQLEXPRESS; without it, the
                 ' default local instance "." is used.
-                a = regKey2.OpenSubKey("SQLEXPRESS").ToString
+                SQLInstanceVarmi = regKey2.OpenSubKey("SQLEXPRESS").ToString
                 AnaFormVeritabaniAdi = ".\SQLEXPRESS"
 
             Catch ex As Exception
