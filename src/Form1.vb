@@ -1556,8 +1556,8 @@ Public Class Form1
     ''' </summary>
     Public Sub elevatorKayıt(ByVal Persid As Double)
 
-        Dim Fieldler As String = 0
-        Dim deger As String = 0
+        Dim Fieldler As String = ""
+        Dim deger As String = ""
         Dim ii As Integer = 0
 
         For ii = 0 To 23
